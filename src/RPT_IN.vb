@@ -153,6 +153,57 @@ Public Class RPT_IN
         End Try
     End Sub
 
+    Public Sub Menu_Click(sender As Object, e As EventArgs)
+        If sender Is M_PRINT Then
+            DGV.EndEdit()
+            With New CrystalView
+                .Name = Name
+                If TC.SelectedIndex = 0 Then
+                    .RepPath = Application.StartupPath & "\File\RPT\AME_" & NullOK(Param(3)).Replace("-", "_") & ".RPT"
+                ElseIf C_REP.SelectedIndex <> -1 Then
+                    .RepPath = Application.StartupPath & "\File\RPT\CUSTOM\" & C_REP.SelectedValue
+                Else
+                    Exit Sub
+                End If
+                ' Values go to the report by position: those of RPT_PY_SD, then the other options in
+                ' MyCondition's order.
+                .Value.AddRange({Param(0), C_HEADER.SelectedIndex, Param(2), C_TYPE.SelectedIndex, Param(3), Param(1), If(K_LOGO.Checked, T_LOGO.Text.Trim, ""), Convert.ToInt16(K_SYMBOL.Checked), NullOK(C_PRO_PRINT.SelectedValue) & ";" & UID & ";" & Param(0)})
+                .Value.AddRange({C_PAPER.SelectedIndex, C_NUM.SelectedIndex, C_DESC.SelectedIndex, C_DISC.SelectedIndex, Convert.ToInt16(K_PRE.Checked), Convert.ToInt16(K_PAID.Checked), Convert.ToInt16(K_VAT.Checked), Convert.ToInt16(K_WHT.Checked), Convert.ToInt16(K_ZERO.Checked), Convert.ToInt16(K_FUN_CUR.Checked), Convert.ToInt16(K_STATUS.Checked), Convert.ToInt16(K_KHR_AMT.Checked)})
+                .BringToFront() : .Show() : PrintMode = True
+                ' The signature rows are put back once the viewer's cursor leaves the wait cursor.
+                AddHandler .CRV.CursorChanged, AddressOf Delegate_MyResetSignature
+            End With
+        ElseIf sender Is M_SAVE Then
+            If C_PRO_PRINT.DropDownStyle = ComboBoxStyle.Simple Then
+                If C_PRO_PRINT.Text.Trim = "" Then
+                    MsgBox("The template name cannot be blank. Please specify a name.", MsgBoxStyle.Exclamation, AppMsg)
+                    C_PRO_PRINT.Focus() : DialogResult = Windows.Forms.DialogResult.None : Exit Sub
+                End If
+                Select Case Tag
+                    Case "EDIT"
+                        ' The template's own line is left out, so keeping its name is no duplicate.
+                        If Exist("ame_sys_pro_pri_2", "var_modid", {"var_modid", "=", Param(3), "AND", "int_line", "<>", C_PRO_PRINT.Tag, "AND", "var_name", "=", C_PRO_PRINT.Text.Trim}, {"template name", C_PRO_PRINT.Text.Trim}, True) Then
+                            DialogResult = Windows.Forms.DialogResult.None : Exit Sub
+                        End If
+                        MAX_LINE = ToDouble(C_PRO_PRINT.Tag)
+                        UpdateTable("ame_sys_pro_pri_2", {"var_modid", "=", Param(3), "AND", "int_line", "=", C_PRO_PRINT.Tag}, "var_name", C_PRO_PRINT.Text.Trim, "var_desc", MyCondition, "tin_per", If(K_PRO_PRINT.Checked, 1, 0))
+                    Case Else
+                        If Exist("ame_sys_pro_pri_2", "var_modid", {"var_modid", "=", Param(3), "AND", "var_name", "=", C_PRO_PRINT.Text.Trim}, {"template name", C_PRO_PRINT.Text.Trim}, True) Then
+                            DialogResult = Windows.Forms.DialogResult.None : Exit Sub
+                        End If
+                        MAX_LINE = CInt(GetTable("ame_sys_pro_pri_2", "COALESCE(MAX(int_line), 0) + 1", , {"var_modid", "=", Param(3)})(0)(0))
+                        InsertTable("ame_sys_pro_pri_2", "int_line", MAX_LINE, "var_modid", Param(3), "var_name", C_PRO_PRINT.Text.Trim, "var_desc", MyCondition, "tin_per", If(K_PRO_PRINT.Checked, 1, 0))
+                End Select
+                ' The template's signature rows are written again from the grid, int_sortor = row index + 1.
+                DeleteTable("ame_sys_sign", "var_id", "=", Param(3), "AND", "int_line", "=", MAX_LINE) : DGV.EndEdit()
+                Call (From r As DataGridViewRow In DGV.Rows).ToList.ForEach(Sub(ByVal r As DataGridViewRow) Ds.Tables(0).Rows.Add(NullOK(Param(3)), MAX_LINE, r.Index + 1, NullOK(r.Cells(1).Value), NullOK(r.Cells(2).Value), NullOK(r.Cells(3).Value), ToBoolean(r.Cells(0).Value), ToBoolean(r.Cells(4).Value), ToBoolean(r.Cells(5).Value), ToBoolean(r.Cells(6).Value)))
+                Dim cmdB As New MySql.Data.MySqlClient.MySqlCommandBuilder(Da(0))
+                Da(0).Update(Ds.Tables(0)) : DialogResult = Windows.Forms.DialogResult.OK
+            End If
+        End If
+        Close()
+    End Sub
+
     Private Sub OpenWordDocument()
         Dim appWord As Microsoft.Office.Interop.Word.Application = CreateObject("Word.Application")
         Dim docWord As Microsoft.Office.Interop.Word.Document = appWord.Documents.Open("D:\Test.docx")
