@@ -196,7 +196,7 @@ Public Class RPT_IN
                 End Select
                 ' The template's signature rows are written again from the grid, int_sortor = row index + 1.
                 DeleteTable("ame_sys_sign", "var_id", "=", Param(3), "AND", "int_line", "=", MAX_LINE) : DGV.EndEdit()
-                Call (From r As DataGridViewRow In DGV.Rows).ToList.ForEach(Sub(ByVal r As DataGridViewRow) Ds.Tables(0).Rows.Add(NullOK(Param(3)), MAX_LINE, r.Index + 1, NullOK(r.Cells(1).Value), NullOK(r.Cells(2).Value), NullOK(r.Cells(3).Value), ToBoolean(r.Cells(0).Value), ToBoolean(r.Cells(4).Value), ToBoolean(r.Cells(5).Value), ToBoolean(r.Cells(6).Value)))
+                DGV.Rows.Cast(Of DataGridViewRow).ToList.ForEach(Sub(r) Ds.Tables(0).Rows.Add(NullOK(Param(3)), MAX_LINE, r.Index + 1, NullOK(r.Cells(1).Value), NullOK(r.Cells(2).Value), NullOK(r.Cells(3).Value), ToBoolean(r.Cells(0).Value), ToBoolean(r.Cells(4).Value), ToBoolean(r.Cells(5).Value), ToBoolean(r.Cells(6).Value)))
                 Dim cmdB As New MySql.Data.MySqlClient.MySqlCommandBuilder(Da(0))
                 Da(0).Update(Ds.Tables(0)) : DialogResult = Windows.Forms.DialogResult.OK
             End If
