@@ -46,8 +46,7 @@ Public Class RPT_IN
                 C_PRO_PRINT.Text = ""
                 C_PRO_PRINT.ValueMember = "int_line" : C_PRO_PRINT.DisplayMember = "var_name" : C_PRO_PRINT.DataSource = DTS.Tables(0)
                 ' Field i of var_desc goes to CTRL(i). If var_desc has more than 19 fields,
-                ' CTRL(i) throws and the empty Catch ends the refresh before the signature grid
-                ' reloads.
+                ' CTRL(i) throws and the Catch shows the error; the signature grid is not reloaded.
                 Dim CTRL() As Control = {TC, C_PAPER, C_HEADER, C_TYPE, C_NUM, C_DESC, C_DISC, K_PRE, K_PAID, K_VAT, K_WHT, K_ZERO, K_FUN_CUR, K_SYMBOL, K_STATUS, K_LOGO, T_LOGO, C_REP, K_KHR_AMT}
                 ' Simple style means the profile is fixed by C_PRO_PRINT.Tag, and the tin_focus
                 ' and tin_per1 rules below do not apply.
@@ -111,6 +110,7 @@ Public Class RPT_IN
             ' under int_line 0.
             If DGV.RowCount = 0 Then Call (From r1 As DataRow In DTS.Tables(1).Rows Where ToDouble(r1("int_line")) = 0).ToList.ForEach(Sub(ByVal r1 As DataRow) DGV.Rows.Add(r1.ItemArray))
         Catch ex As Exception
+            Loading_Message(MSG_TYPE.Group, MSG_KEY.Information, ex.Message)
         End Try
     End Sub
     Public Sub Form_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -150,6 +150,7 @@ Public Class RPT_IN
             ' 1 can still be assigned during the refresh.
             If Custom_Client = "" Then TC.TabPages.RemoveAt(1)
         Catch ex As Exception
+            Loading_Message(MSG_TYPE.Group, MSG_KEY.Information, ex.Message)
         End Try
     End Sub
 
@@ -250,8 +251,8 @@ Public Class RPT_IN
                                 My.Computer.FileSystem.CopyFile(openFD.FileName, DirPicPath, True)
                             Else
                                 ' A file already in the signature folder is not copied. Only its
-                                ' stored name is set.
-                                ROW1.Cells(6).Value = "\" & NullOK(ROW1.Cells(5).Value) & IO.Path.GetExtension(openFD.FileName)
+                                ' own name is stored.
+                                ROW1.Cells(6).Value = IO.Path.GetFileName(openFD.FileName)
                             End If
                         End If
                     Else
@@ -295,6 +296,9 @@ Public Class RPT_IN
     Public Sub DGV_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles DGV.CellValueChanged
         If e.RowIndex <> -1 And e.ColumnIndex <> -1 Then
             Dim ROW As DataGridViewRow = DGV.Rows(e.RowIndex)
+            ' In template upkeep the shared rows of line 0, shown when the template has none, are
+            ' not written: Save writes the grid under the template's own line.
+            If C_PRO_PRINT.DropDownStyle = ComboBoxStyle.Simple And ToDouble(ROW.Cells(7).Value) = 0 Then Exit Sub
             ' Each cell edit is written to ame_sys_sign at once. The key is the document type, the
             ' profile in cell 7 and row index + 1 as int_sortor, so row 0 updates sort order 1.
             UpdateTable("ame_sys_sign", {"var_id", "=", Param(3), "AND", "int_line", "=", ROW.Cells(7).Value, "AND", "int_sortor", "=", e.RowIndex + 1}, {"var_desc1", NullOK(ROW.Cells(1).Value), "var_desc2", NullOK(ROW.Cells(2).Value), "var_empid", NullOK(ROW.Cells(3).Value), "tin_per1", ToBoolean(ROW.Cells(4).Value), "tin_per2", ToBoolean(ROW.Cells(5).Value), "tin_per3", ToBoolean(ROW.Cells(6).Value), "tin_display", ToBoolean(ROW.Cells(0).Value)})

@@ -111,6 +111,7 @@ Public Class RPT_PY_SD
             DTS.Tables(1).Rows.Cast(Of DataRow).Where(Function(r1) ToDouble(r1("int_line"), 0) = ToDouble(Me.C_PRO_PRINT.SelectedValue, 0)).ToList.ForEach(Sub(r1) Me.DGV.Rows.Add(r1.ItemArray))
             If Me.DGV.RowCount = 0 Then DTS.Tables(1).Rows.Cast(Of DataRow).Where(Function(r1) ToDouble(r1("int_line"), 0) = 0).ToList.ForEach(Sub(r1) Me.DGV.Rows.Add(r1.ItemArray))
         Catch ex As Exception
+            Loading_Message(0, 9, ex.Message)
         End Try
     End Sub
 
@@ -297,6 +298,9 @@ Public Class RPT_PY_SD
     Public Sub DGV_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGV.CellValueChanged
         If Not e.RowIndex = -1 And Not e.ColumnIndex = -1 Then
             Dim CurRow As DataGridViewRow = Me.DGV.Rows(e.RowIndex)
+            ' In template upkeep the shared rows of line 0, shown when the template has none, are
+            ' not written: Save writes the grid under the template's own line.
+            If Me.C_PRO_PRINT.DropDownStyle = ComboBoxStyle.Simple And ToDouble(CurRow.Cells(7).Value, 0) = 0 Then Exit Sub
             Dim CMD1 As String = "ame_sys_sign"
             UpdateTable(CMD1, {"var_id", "=", "AR-PY-SD", "AND", "int_line", "=", CurRow.Cells(7).Value, "AND", "int_sortor", "=", e.RowIndex + 1}, "var_desc1", NullOK(CurRow.Cells(1).Value), "var_desc2", NullOK(CurRow.Cells(2).Value), "var_empid", NullOK(CurRow.Cells(3).Value), "tin_per1", ToBoolean(CurRow.Cells(4).Value), "tin_per2", ToBoolean(CurRow.Cells(5).Value), "tin_per3", ToBoolean(CurRow.Cells(6).Value), "tin_display", ToBoolean(CurRow.Cells(0).Value))
 

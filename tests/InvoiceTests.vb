@@ -12,6 +12,9 @@ Public Class InvoiceTests
         Assert.Equal("Show ST", F.K_WHT.Text)
         Assert.Equal({"Prepared by", "Approved by"}, F.DGV.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value))
         Assert.Equal(1, F.TC.TabCount)
+        ' A saved option out of range is reported, not dropped.
+        UpdateTable("ame_sys_pro_pri_2", {"var_modid", "=", "AR-IN", "AND", "int_line", "=", 1}, "var_desc", "0|9")
+        Assert.NotEqual("", Message(Sub() Inv()))
     End Sub
 
     <Fact>
@@ -92,13 +95,14 @@ Public Class InvoiceTests
     <Fact>
     Public Sub SaveAdd_InsertsTheTemplateAndItsSignatureRows()
         Dim F = Inv(Mode:="ADD")
-        F.C_PRO_PRINT.Text = "Receipt" : F.C_PAPER.SelectedIndex = 1 : F.K_VAT.Checked = True
+        F.C_PRO_PRINT.Text = "Receipt" : F.C_PAPER.SelectedIndex = 1 : F.K_VAT.Checked = True : F.DGV(1, 0).Value = "Received by"
         Dim Desc As String = F.MyCondition
         F.M_SAVE.PerformClick()
         Assert.True(F.IsDisposed)
         Dim T = Rows("ame_sys_pro_pri_2", "int_line, var_desc", "int_line", "var_modid", "=", "AR-IN", "AND", "var_name", "=", "Receipt").Single
         Assert.Equal({3, Desc}, {T(0), T(1)})
-        Assert.Equal({"Issued by"}, Rows("ame_sys_sign", "var_desc1", "int_sortor", "var_id", "=", "AR-IN", "AND", "int_line", "=", 3).Select(Function(r) r(0)))
+        Assert.Equal({"Received by"}, Rows("ame_sys_sign", "var_desc1", "int_sortor", "var_id", "=", "AR-IN", "AND", "int_line", "=", 3).Select(Function(r) r(0)))
+        Assert.Equal("Issued by", Sign("AR-IN", 0, 1))
     End Sub
 
     <Fact>

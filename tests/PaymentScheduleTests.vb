@@ -92,13 +92,14 @@ Public Class PaymentScheduleTests
     <Fact>
     Public Sub SaveAdd_InsertsTheTemplateAndItsSignatureRows()
         Dim F = PySd("ADD")
-        F.C_PRO_PRINT.Text = "Weekly" : F.C_HEADER.SelectedIndex = 3
+        F.C_PRO_PRINT.Text = "Weekly" : F.C_HEADER.SelectedIndex = 3 : F.DGV(1, 1).Value = "Paid by"
         Dim Desc As String = F.MyCondition
         F.M_SAVE.PerformClick()
         Assert.True(F.IsDisposed)
         Dim T = Rows("ame_sys_pro_pri_2", "int_line, var_desc", "int_line", "var_modid", "=", "AR-PY-SD", "AND", "var_name", "=", "Weekly").Single
         Assert.Equal({3, Desc}, {T(0), T(1)})
-        Assert.Equal({"Prepared by", "Received by"}, Rows("ame_sys_sign", "var_desc1", "int_sortor", "var_id", "=", "AR-PY-SD", "AND", "int_line", "=", 3).Select(Function(r) r(0)))
+        Assert.Equal({"Prepared by", "Paid by"}, Rows("ame_sys_sign", "var_desc1", "int_sortor", "var_id", "=", "AR-PY-SD", "AND", "int_line", "=", 3).Select(Function(r) r(0)))
+        Assert.Equal("Received by", Sign("AR-PY-SD", 0, 2))
     End Sub
 
     <Fact>
