@@ -62,7 +62,7 @@ Public Class RPT_PY_SD
                         ElseIf TypeOf Ctrl(n) Is CheckBox Then
                             CType(Ctrl(n), CheckBox).Checked = CBool(Str(n))
                         ElseIf TypeOf Ctrl(n) Is TextBox Then
-                            CType(Ctrl(n), TextBox).Text = CStr(Str(n))
+                            CType(Ctrl(n), TextBox).Text = Str(n)
                         End If
                     Next
                     Me.K_PRO_PRINT.Checked = ToBoolean(RW("tin_per2"))
@@ -96,7 +96,7 @@ Public Class RPT_PY_SD
                                 ElseIf TypeOf Ctrl(n) Is CheckBox Then
                                     CType(Ctrl(n), CheckBox).Checked = CBool(Str(n))
                                 ElseIf TypeOf Ctrl(n) Is TextBox Then
-                                    CType(Ctrl(n), TextBox).Text = CStr(Str(n))
+                                    CType(Ctrl(n), TextBox).Text = Str(n)
                                 End If
                             Next
                             Me.K_PRO_PRINT.Checked = ToBoolean(RW("tin_per2"))
@@ -111,7 +111,7 @@ Public Class RPT_PY_SD
             DTS.Tables(1).Rows.Cast(Of DataRow).Where(Function(r1) ToDouble(r1("int_line"), 0) = ToDouble(Me.C_PRO_PRINT.SelectedValue, 0)).ToList.ForEach(Sub(r1) Me.DGV.Rows.Add(r1.ItemArray))
             If Me.DGV.RowCount = 0 Then DTS.Tables(1).Rows.Cast(Of DataRow).Where(Function(r1) ToDouble(r1("int_line"), 0) = 0).ToList.ForEach(Sub(r1) Me.DGV.Rows.Add(r1.ItemArray))
         Catch ex As Exception
-            Loading_Message(0, 9, ex.Message)
+            Loading_Message(MSG_TYPE.Group, MSG_KEY.Information, ex.Message)
         End Try
     End Sub
 
@@ -205,7 +205,7 @@ Public Class RPT_PY_SD
                             DialogResult = Windows.Forms.DialogResult.None
                             Exit Sub
                         End If
-                        Me.MAX_LINE = CInt(GetTable("ame_sys_pro_pri_2", "COALESCE(MAX(int_line), 0) + 1", Nothing, {"var_modid", "=", "AR-PY-SD"}, Nothing, Nothing).AsEnumerable(0)(0))
+                        Me.MAX_LINE = CInt(GetTable("ame_sys_pro_pri_2", "COALESCE(MAX(int_line), 0) + 1", Nothing, {"var_modid", "=", "AR-PY-SD"}, Nothing, Nothing)(0)(0))
 
                         InsertTable("ame_sys_pro_pri_2", "int_line", Me.MAX_LINE, "var_modid", "AR-PY-SD", "var_name", Me.C_PRO_PRINT.Text.Trim, "var_desc", MyCondition, "tin_per", If(Me.K_PRO_PRINT.Checked, 1, 0))
 
@@ -242,8 +242,8 @@ Public Class RPT_PY_SD
                         .Pro_Param.Add(curRow.Cells("Employee ID").Value)
                         .Pro_Param.Add("TRUE")
                         If .ShowDialog = Windows.Forms.DialogResult.OK Then
-                            Dim SelectedCells As DataGridViewRow = .dgv.SelectedRows(0)
-                            curRow.Cells("Employee ID").Value = SelectedCells.Cells(0).Value
+                            Dim SelectedRow As DataGridViewRow = .dgv.SelectedRows(0)
+                            curRow.Cells("Employee ID").Value = SelectedRow.Cells(0).Value
                         End If
                     End With
             End Select
@@ -251,7 +251,7 @@ Public Class RPT_PY_SD
             Me.DGV.Select()
 
         Catch ex As Exception
-            Loading_Message(0, 9, ex.Message)
+            Loading_Message(MSG_TYPE.Group, MSG_KEY.Information, ex.Message)
         End Try
     End Sub
 #End Region
@@ -301,8 +301,7 @@ Public Class RPT_PY_SD
             ' In template upkeep the shared rows of line 0, shown when the template has none, are
             ' not written: Save writes the grid under the template's own line.
             If Me.C_PRO_PRINT.DropDownStyle = ComboBoxStyle.Simple And ToDouble(CurRow.Cells(7).Value, 0) = 0 Then Exit Sub
-            Dim CMD1 As String = "ame_sys_sign"
-            UpdateTable(CMD1, {"var_id", "=", "AR-PY-SD", "AND", "int_line", "=", CurRow.Cells(7).Value, "AND", "int_sortor", "=", e.RowIndex + 1}, "var_desc1", NullOK(CurRow.Cells(1).Value), "var_desc2", NullOK(CurRow.Cells(2).Value), "var_empid", NullOK(CurRow.Cells(3).Value), "tin_per1", ToBoolean(CurRow.Cells(4).Value), "tin_per2", ToBoolean(CurRow.Cells(5).Value), "tin_per3", ToBoolean(CurRow.Cells(6).Value), "tin_display", ToBoolean(CurRow.Cells(0).Value))
+            UpdateTable("ame_sys_sign", {"var_id", "=", "AR-PY-SD", "AND", "int_line", "=", CurRow.Cells(7).Value, "AND", "int_sortor", "=", e.RowIndex + 1}, "var_desc1", NullOK(CurRow.Cells(1).Value), "var_desc2", NullOK(CurRow.Cells(2).Value), "var_empid", NullOK(CurRow.Cells(3).Value), "tin_per1", ToBoolean(CurRow.Cells(4).Value), "tin_per2", ToBoolean(CurRow.Cells(5).Value), "tin_per3", ToBoolean(CurRow.Cells(6).Value), "tin_display", ToBoolean(CurRow.Cells(0).Value))
 
             Me.EditMode = True
         End If
@@ -348,11 +347,11 @@ Public Class RPT_PY_SD
         ' All grid rows share one line, so the first row's column 7 identifies it.
         Dim oCell As DataGridViewCell = Me.DGV.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(7)).FirstOrDefault
         If IsNothing(oCell) = False Then
-            Dim xline As Integer = 0
+            Dim Sortor As Integer = 0
             Me.DTS.Tables(1).Rows.Cast(Of DataRow).Where(Function(r1) ToDouble(r1(7), 0) = ToDouble(oCell.Value, 0)).ToList.ForEach(
                 Sub(r1)
-                    xline += 1
-                    Me.Ds.Tables(0).Rows.Add("AR-PY-SD", ToDouble(oCell.Value, 0), xline, NullOK(r1(1)), NullOK(r1(2)), NullOK(r1(3)), ToBoolean(r1(0)), ToBoolean(r1(4)), ToBoolean(r1(5)), ToBoolean(r1(6)))
+                    Sortor += 1
+                    Me.Ds.Tables(0).Rows.Add("AR-PY-SD", ToDouble(oCell.Value, 0), Sortor, NullOK(r1(1)), NullOK(r1(2)), NullOK(r1(3)), ToBoolean(r1(0)), ToBoolean(r1(4)), ToBoolean(r1(5)), ToBoolean(r1(6)))
                 End Sub)
             Ds.Tables(0).AcceptChanges()
             ' AcceptChanges then SetModified turns the re-added rows into updates of existing
