@@ -37,7 +37,7 @@ Public Class RPT_IN
         ' MyRefreshProfilePrinting, because values are read back by position. For example,
         ' Standard tab, A4, Letter Head and only VAT ticked gives "0|0|2|…|0|0|1|0|…". A "|"
         ' inside the logo path would add a field and shift every value after it.
-        Return "" & TC.SelectedIndex & "|" & C_PAPER.SelectedIndex & "|" & C_HEADER.SelectedIndex & "|" & C_TYPE.SelectedIndex & "|" & C_NUM.SelectedIndex & "|" & C_DESC.SelectedIndex & "|" & C_DISC.SelectedIndex & "|" & If(K_PRE.Checked, 1, 0) & "|" & If(K_PAID.Checked, 1, 0) & "|" & If(K_VAT.Checked, 1, 0) & "|" & If(K_WHT.Checked, 1, 0) & "|" & If(K_ZERO.Checked, 1, 0) & "|" & If(K_FUN_CUR.Checked, 1, 0) & "|" & If(K_SYMBOL.Checked, 1, 0) & "|" & If(K_STATUS.Checked, 1, 0) & "|" & If(K_LOGO.Checked, 1, 0) & "|" & T_LOGO.Text.Trim & "|" & C_REP.SelectedIndex & "|" & If(K_KHR_AMT.Checked, 1, 0)
+        Return TC.SelectedIndex & "|" & C_PAPER.SelectedIndex & "|" & C_HEADER.SelectedIndex & "|" & C_TYPE.SelectedIndex & "|" & C_NUM.SelectedIndex & "|" & C_DESC.SelectedIndex & "|" & C_DISC.SelectedIndex & "|" & If(K_PRE.Checked, 1, 0) & "|" & If(K_PAID.Checked, 1, 0) & "|" & If(K_VAT.Checked, 1, 0) & "|" & If(K_WHT.Checked, 1, 0) & "|" & If(K_ZERO.Checked, 1, 0) & "|" & If(K_FUN_CUR.Checked, 1, 0) & "|" & If(K_SYMBOL.Checked, 1, 0) & "|" & If(K_STATUS.Checked, 1, 0) & "|" & If(K_LOGO.Checked, 1, 0) & "|" & T_LOGO.Text.Trim & "|" & C_REP.SelectedIndex & "|" & If(K_KHR_AMT.Checked, 1, 0)
     End Function
     Public Sub MyRefreshProfilePrinting(SelectedValueChanged As Boolean)
         Try
@@ -242,17 +242,17 @@ Public Class RPT_IN
                     If DirectoryExists(DefPic) Then
                         Dim openFD As New OpenFileDialog With {.Filter = "(Image Files)|*.jpg;*.jpeg;*.jpe;*.png;*.bmp|JPEG |*.jpg;*.jpeg;*.jpe|PNG |*.png|BMP |*.bmp"}
                         If openFD.ShowDialog = Windows.Forms.DialogResult.OK Then
-                            Dim ROW1 As DataGridViewRow = DGV.Rows(DGV.CurrentCell.RowIndex) : Dim DirPicPath As String = CStr(DefPic & "\Signature\" & Param(3)) : If Not DirectoryExists(DirPicPath) Then My.Computer.FileSystem.CreateDirectory(DirPicPath)
+                            Dim DirPicPath As String = DefPic & "\Signature\" & Param(3) : If Not DirectoryExists(DirPicPath) Then My.Computer.FileSystem.CreateDirectory(DirPicPath)
                             If IO.Path.GetDirectoryName(openFD.FileName) <> DirPicPath Then
                                 ' The image is copied under the name in cell 5 plus its own
                                 ' extension, overwriting any existing file. For example, "3" with
                                 ' sig.png becomes 3.png.
-                                ROW1.Cells(6).Value = NullOK(ROW1.Cells(5).Value) & IO.Path.GetExtension(openFD.FileName) : DirPicPath &= "\" & NullOK(ROW1.Cells(5).Value) & IO.Path.GetExtension(openFD.FileName)
+                                ROW.Cells(6).Value = NullOK(ROW.Cells(5).Value) & IO.Path.GetExtension(openFD.FileName) : DirPicPath &= "\" & NullOK(ROW.Cells(5).Value) & IO.Path.GetExtension(openFD.FileName)
                                 My.Computer.FileSystem.CopyFile(openFD.FileName, DirPicPath, True)
                             Else
                                 ' A file already in the signature folder is not copied. Only its
                                 ' own name is stored.
-                                ROW1.Cells(6).Value = IO.Path.GetFileName(openFD.FileName)
+                                ROW.Cells(6).Value = IO.Path.GetFileName(openFD.FileName)
                             End If
                         End If
                     Else
@@ -325,23 +325,23 @@ Public Class RPT_IN
     End Sub
     Public Sub Delegate_MyResetSignature(sender As Object, e As EventArgs)
         If EditMode And PrintMode Then
-            Dim MyReport As CrystalDecisions.Windows.Forms.CrystalReportViewer = TryCast(sender, CrystalDecisions.Windows.Forms.CrystalReportViewer)
+            Dim CRV As CrystalDecisions.Windows.Forms.CrystalReportViewer = TryCast(sender, CrystalDecisions.Windows.Forms.CrystalReportViewer)
             ' The reset waits until the viewer has finished loading, so the report still prints
             ' the edited signatures.
-            If MyReport.Cursor <> Cursors.WaitCursor Then MyResetSignature()
+            If CRV.Cursor <> Cursors.WaitCursor Then MyResetSignature()
         End If
     End Sub
     Public Sub MyResetSignature()
         If C_PRO_PRINT.DropDownStyle = ComboBoxStyle.Simple Then Exit Sub
         ' Every grid row has the same profile line in cell 7, so the first row is enough. An empty
         ' grid skips the reset.
-        DGV.EndEdit() : Dim Sortor As Integer : Dim Sign As DataGridViewCell = (From R As DataGridViewRow In DGV.Rows Select R.Cells(7)).FirstOrDefault
-        If Not IsNothing(Sign) Then
+        DGV.EndEdit() : Dim Sortor As Integer : Dim LineCell As DataGridViewCell = (From R As DataGridViewRow In DGV.Rows Select R.Cells(7)).FirstOrDefault
+        If Not IsNothing(LineCell) Then
             ' The rows are rebuilt from the snapshot in DTS.Tables(1) and renumbered 1, 2, 3… in
             ' table order.
-            Call (From r1 As DataRow In DTS.Tables(1).Rows Where ToDouble(r1(7)) = ToDouble(Sign.Value)).ToList.ForEach(Sub(ByVal r1 As DataRow)
+            Call (From r1 As DataRow In DTS.Tables(1).Rows Where ToDouble(r1(7)) = ToDouble(LineCell.Value)).ToList.ForEach(Sub(ByVal r1 As DataRow)
                                                                                                                    Sortor += 1
-                                                                                                                   Ds.Tables(0).Rows.Add(NullOK(Param(3)), ToDouble(Sign.Value), Sortor, NullOK(r1(1)), NullOK(r1(2)), NullOK(r1(3)), ToBoolean(r1(0)), ToBoolean(r1(4)), ToBoolean(r1(5)), ToBoolean(r1(6)))
+                                                                                                                   Ds.Tables(0).Rows.Add(NullOK(Param(3)), ToDouble(LineCell.Value), Sortor, NullOK(r1(1)), NullOK(r1(2)), NullOK(r1(3)), ToBoolean(r1(0)), ToBoolean(r1(4)), ToBoolean(r1(5)), ToBoolean(r1(6)))
                                                                                                                End Sub)
 
             ' AcceptChanges followed by SetModified makes the adapter send UPDATE statements
