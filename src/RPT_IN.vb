@@ -318,7 +318,7 @@ Public Class RPT_IN
 #End Region
 
     Private EditMode As Boolean, PrintMode As Boolean
-    Public Sub RPT_CB_CAR_FormClosing(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Public Sub Form_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Edits are saved live, so closing without printing restores the signature rows loaded
         ' when the form opened.
         If EditMode And Not PrintMode Then MyResetSignature()

@@ -319,7 +319,7 @@ Public Class RPT_PY_SD
     End Sub
 
 #Region "Delegate Printing"
-    Public Sub RPT_CB_CAR_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Public Sub Form_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Without a preview, edits written to the database are restored on close; with a preview,
         ' the viewer's cursor handler restores them instead.
         If Me.EditMode And Not Me.PrintMode Then
