@@ -1,4 +1,4 @@
-''' <summary>RPT_IN's jobs, run as the host runs the dialog.</summary>
+''' <summary>What RPT_IN does, run as the host runs the dialog.</summary>
 Public Class InvoiceTests
     Inherits Db
 

@@ -1,4 +1,4 @@
-''' <summary>RPT_PY_SD's jobs, run as the host runs the dialog.</summary>
+''' <summary>What RPT_PY_SD does, run as the host runs the dialog.</summary>
 Public Class PaymentScheduleTests
     Inherits Db
 
